@@ -224,7 +224,7 @@ Module Mdl_Files
                             ' ZIP entry names use "/"; they are turned into "\" so that folder
                             ' entries end in "\" and can be recognised below. A relative
                             ' destFile resolves against the current directory.
-                            DestinoZipEx = IO.Path.Combine(destFile, entry.FullName).Replace("/", "\").Trim
+                            DestinoZipEx = IO.Path.Combine(BaseZipEx, entry.FullName).Replace("/", "\").Trim
                             ' Entries whose full path falls outside the base folder, such as
                             ' "..\x" or a rooted name, are skipped without any message.
                             If Not IO.Path.GetFullPath(DestinoZipEx).StartsWith(BaseZipEx, StringComparison.OrdinalIgnoreCase) Then
