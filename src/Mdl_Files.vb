@@ -235,6 +235,9 @@ Module Mdl_Files
                             If DestinoZipEx.Substring(DestinoZipEx.Length - 1) = "\" Then
                                 If Not Directory.Exists(DestinoZipEx) Then Dim Folder As DirectoryInfo = Directory.CreateDirectory(DestinoZipEx)
                             End If
+                            ' The folder of a file entry, the target folder included, is made too,
+                            ' since ExtractToFile makes none.
+                            Directory.CreateDirectory(DestinoZipEx.Substring(0, DestinoZipEx.LastIndexOf("\") + 1))
                             ' Overwrite is True, so files already in the target folder are
                             ' replaced by the packaged ones.
                             Call System.IO.Compression.ZipFileExtensions.ExtractToFile(entry, DestinoZipEx, True)

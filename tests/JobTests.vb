@@ -39,12 +39,9 @@ Public MustInherit Class TempFolderTest
     Protected Shared Sub WriteZip(ByVal File1 As String, ParamArray Entries As String())
         Using Zip As ZipArchive = ZipFile.Open(File1, ZipArchiveMode.Create)
             For Each Entry As String In Entries
-                Dim ZipEntry As ZipArchiveEntry = Zip.CreateEntry(Entry)
-                If Not Entry.EndsWith("/") Then
-                    Using Writer As New StreamWriter(ZipEntry.Open())
-                        Writer.Write("nuevo " & Entry)
-                    End Using
-                End If
+                Using Writer As New StreamWriter(Zip.CreateEntry(Entry).Open())
+                    Writer.Write("nuevo " & Entry)
+                End Using
             Next
         End Using
     End Sub
@@ -90,7 +87,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job2_ZipPackageLandsInRelativeFolder()
-        WriteZip("paquete.zip", "a.txt", "sub/", "sub/b.txt")
+        WriteZip("paquete.zip", "a.txt", "sub/b.txt")
         Directory.CreateDirectory("carpeta")
         File.WriteAllText(Path.Combine("carpeta", "a.txt"), "viejo")
 
