@@ -222,22 +222,18 @@ Module Mdl_Files
                     For Each entry As System.IO.Compression.ZipArchiveEntry In archive.Entries
                         Try
                             ' ZIP entry names use "/"; they are turned into "\" so that folder
-                            ' entries end in "\" and can be recognised below. A relative
-                            ' destFile resolves against the current directory.
+                            ' entries end in "\" and can be recognised below. The entry is
+                            ' placed under BaseZipEx, the full path of the target folder.
                             DestinoZipEx = IO.Path.Combine(BaseZipEx, entry.FullName).Replace("/", "\").Trim
                             ' Entries whose full path falls outside the base folder, such as
                             ' "..\x" or a rooted name, are skipped without any message.
                             If Not IO.Path.GetFullPath(DestinoZipEx).StartsWith(BaseZipEx, StringComparison.OrdinalIgnoreCase) Then
                                 Continue For
                             End If
-                            ' Folder entries end in "\" after the replacement above; their
-                            ' folder is created when missing.
-                            If DestinoZipEx.Substring(DestinoZipEx.Length - 1) = "\" Then
-                                If Not Directory.Exists(DestinoZipEx) Then Dim Folder As DirectoryInfo = Directory.CreateDirectory(DestinoZipEx)
-                            End If
-                            ' The folder of a file entry, the target folder included, is made too,
-                            ' since ExtractToFile makes none.
-                            Directory.CreateDirectory(DestinoZipEx.Substring(0, DestinoZipEx.LastIndexOf("\") + 1))
+                            ' The entry's folder (a folder entry ends in "\" after the replacement
+                            ' above) is created when missing, since ExtractToFile makes none.
+                            Dim CarpetaZipEx As String = DestinoZipEx.Substring(0, DestinoZipEx.LastIndexOf("\") + 1)
+                            If Not Directory.Exists(CarpetaZipEx) Then Dim Folder As DirectoryInfo = Directory.CreateDirectory(CarpetaZipEx)
                             ' Overwrite is True, so files already in the target folder are
                             ' replaced by the packaged ones.
                             Call System.IO.Compression.ZipFileExtensions.ExtractToFile(entry, DestinoZipEx, True)
