@@ -85,8 +85,8 @@ Module Mdl_Files
         If Opc_Cab.Idioma = Module1.PRG_ID_ESP Then Mensaje = "Comprimiendo archivo de clonado en: "
         If Opc_Cab.Idioma = Module1.PRG_ID_ENG Then Mensaje = "Compressing cloned file in: "
         MensajeOrg = Mensaje & destFile
-        ' Mode 3 writes only to the status label, so this clears it.
-        Mdl_General.Fcn_Mensajes("", "", 3, StatusLabel, RichTextBox, RichTextBoxEx)
+        ' Mode 3 writes only to the status label.
+        Mdl_General.Fcn_Mensajes(MensajeOrg, "", 3, StatusLabel, RichTextBox, RichTextBoxEx)
 
 
         If Opc_Cab.Idioma = Module1.PRG_ID_ESP Then Mensaje2 = "Completado."
@@ -165,6 +165,7 @@ Module Mdl_Files
         Dim MensajeExt As String = ""
         Dim MensajeOrg As String         'Cadena que almacena el texto principal
         Dim DestinoZipEx As String = "" 'Puntero al archivo comprimido en modo =2
+        Dim ErrorZipEx As Boolean = False 'Alguna entrada del modo 2 no se pudo extraer
         Dim cfi As FileInfo = Nothing
         Dim dfi As FileInfo = Nothing
 
@@ -235,14 +236,16 @@ Module Mdl_Files
                             Dim CarpetaZipEx As String = DestinoZipEx.Substring(0, DestinoZipEx.LastIndexOf("\") + 1)
                             If Not Directory.Exists(CarpetaZipEx) Then Dim Folder As DirectoryInfo = Directory.CreateDirectory(CarpetaZipEx)
                             ' Overwrite is True, so files already in the target folder are
-                            ' replaced by the packaged ones.
-                            Call System.IO.Compression.ZipFileExtensions.ExtractToFile(entry, DestinoZipEx, True)
+                            ' replaced by the packaged ones. A folder entry has nothing more to extract.
+                            If Not DestinoZipEx.EndsWith("\") Then Call System.IO.Compression.ZipFileExtensions.ExtractToFile(entry, DestinoZipEx, True)
                         Catch ex As Exception
                             ' A failing entry does not stop the loop. The remaining entries
-                            ' are still extracted and the function still returns True.
+                            ' are still extracted, and the function returns False at the end.
                             Dim Mns1 As String
                             If Opc_Cab.Idioma = Module1.PRG_ID_ESP Then Mns1 = "Error descomprimiendo: " & entry.FullName & " en: " & destFile
                             If Opc_Cab.Idioma = Module1.PRG_ID_ENG Then Mns1 = "Error decompressing: " & entry.FullName & " in: " & destFile
+                            Mdl_General.Fcn_Mensajes(Mns1, Mns1 & " - Error: (" & ex.HResult & ") " & ex.Message, 6, StatusLabel, RichTextBox, RichTextBoxEx)
+                            ErrorZipEx = True
                         End Try
                     Next
                 End Using
@@ -260,6 +263,12 @@ Module Mdl_Files
             Form1.Cursor = Cursors.Default
             Return False
         End Try
+
+        ' Entries that failed were each shown in the loop, so there is no success message.
+        If ErrorZipEx Then
+            Form1.Cursor = Cursors.Default
+            Return False
+        End If
 
         ' This success message and True are also reached when Modo is neither 1 nor 2 and
         ' nothing was done.
@@ -354,10 +363,17 @@ Module Mdl_Files
         If Opc_Cab.Idioma = Module1.PRG_ID_ENG Then Mensaje2 = "Completed."
 
         ' The three streams are opened outside the Try, so an error opening either file
-        ' reaches the caller directly. FileShare.Read lets other readers use the source while
-        ' it is compressed.
+        ' reaches the caller directly; the source is closed and the cursor restored first.
+        ' FileShare.Read lets other readers use the source while it is compressed.
         Dim SourceStream As FileStream = New FileStream(sourceFile, FileMode.Open, FileAccess.Read, FileShare.Read)
-        Dim DestinationStream As FileStream = New FileStream(destFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+        Dim DestinationStream As FileStream
+        Try
+            DestinationStream = New FileStream(destFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+        Catch
+            SourceStream.Close()
+            Form1.Cursor = Cursors.Default
+            Throw
+        End Try
         Dim CompressionStream As GZipStream = New GZipStream(DestinationStream, CompressionMode.Compress)
 
         Try
@@ -455,8 +471,17 @@ Module Mdl_Files
         ' Crear los stream de destino y origen y GZipStream, tomando los bytes de origen (GZipStream) en el
         Dim DestinationStream As FileStream = New FileStream(destFile, FileMode.Create, FileAccess.Write, FileShare.Read)
         ' The destination is created before the source is opened. Both opens are outside the
-        ' Try, so their errors reach the caller.
-        Dim SourceStream As FileStream = New FileStream(sourceFile, FileMode.Open, FileAccess.Read, FileShare.Read)
+        ' Try, so their errors reach the caller; a source that cannot be opened first closes
+        ' and removes the new, empty destination and restores the cursor.
+        Dim SourceStream As FileStream
+        Try
+            SourceStream = New FileStream(sourceFile, FileMode.Open, FileAccess.Read, FileShare.Read)
+        Catch
+            DestinationStream.Close()
+            File.Delete(destFile)
+            Form1.Cursor = Cursors.Default
+            Throw
+        End Try
         Dim DecompressionStream As GZipStream = New GZipStream(SourceStream, CompressionMode.Decompress)
 
         Dim buffer(0 To 10000) As Byte

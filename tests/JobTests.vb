@@ -87,7 +87,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job2_ZipPackageLandsInRelativeFolder()
-        WriteZip("paquete.zip", "a.txt", "sub/b.txt")
+        WriteZip("paquete.zip", "a.txt", "vacia/", "sub/b.txt")
         Directory.CreateDirectory("carpeta")
         File.WriteAllText(Path.Combine("carpeta", "a.txt"), "viejo")
 
@@ -95,7 +95,14 @@ Public Class JobTests
 
         Assert.Equal("nuevo a.txt", File.ReadAllText(Path.Combine(Dir, "carpeta", "a.txt")))
         Assert.Equal("nuevo sub/b.txt", File.ReadAllText(Path.Combine(Dir, "carpeta", "sub", "b.txt")))
+        Assert.True(Directory.Exists(Path.Combine(Dir, "carpeta", "vacia")))
         Assert.Contains("Descomprimido archivo de clonado en: carpeta", Frm.Rtb_Log.Text)
+
+        ' A file in use is not replaced: its error is logged and the result is False.
+        Using EnUso As New FileStream(Path.Combine("carpeta", "a.txt"), FileMode.Open, FileAccess.Read, FileShare.None)
+            Assert.False(Mdl_Files.Fcn_DecompressFileStream("paquete.zip", "carpeta", 2, Frm.Lbl_Status, Frm.Rtb_Log, Frm.Rtb_LogEx))
+        End Using
+        Assert.Contains("Error descomprimiendo: a.txt en: carpeta", Frm.Rtb_Log.Text)
     End Sub
 
     <Fact>
