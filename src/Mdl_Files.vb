@@ -52,17 +52,12 @@ Module Mdl_Files
                                    Optional ByVal RichTextBox As RichTextBox = Nothing, _
                                    Optional ByVal RichTextBoxEx As RichTextBox = Nothing) As Boolean
 
-        Dim Cadena As String 'General
-        Dim CadenaEx As String 'Decripcion Extendida
         Dim Mensaje As String
         Dim Mensaje2 As String = ""
-        Dim MensajeExt As String = ""
         Dim MensajeOrg As String         'Cadena que almacena el texto principal
 
 
-        Dim sfi As FileInfo = Nothing
         Dim cfi As FileInfo = Nothing
-        Dim dfi As FileInfo = Nothing
 
 
         ' A missing source is logged to both rich boxes (mode 6) and returns False before the
@@ -158,16 +153,11 @@ Module Mdl_Files
                                    Optional ByVal RichTextBox As RichTextBox = Nothing, _
                                    Optional ByVal RichTextBoxEx As RichTextBox = Nothing) As Boolean
 
-        Dim Cadena As String 'General
-        Dim CadenaEx As String 'Decripcion Extendida
         Dim Mensaje As String
         Dim Mensaje2 As String = ""
-        Dim MensajeExt As String = ""
         Dim MensajeOrg As String         'Cadena que almacena el texto principal
         Dim DestinoZipEx As String = "" 'Puntero al archivo comprimido en modo =2
         Dim ErrorZipEx As Boolean = False 'Alguna entrada del modo 2 no se pudo extraer
-        Dim cfi As FileInfo = Nothing
-        Dim dfi As FileInfo = Nothing
 
 
         If Not My.Computer.FileSystem.FileExists(sourceFile) Then
@@ -199,9 +189,6 @@ Module Mdl_Files
             If Modo = 1 Then
                 Dim fi As New System.IO.FileInfo(sourceFile)
                 Using sfs As System.IO.FileStream = fi.OpenRead()
-                    ' Crear el decompresor.
-                    Dim currentFileName As String = fi.FullName
-                    Dim newFileName As String = currentFileName.Remove(currentFileName.Length - fi.Extension.Length)
                     ' Leer el archivo origen y descomprimirlo en stream
                     Using DFileStream As System.IO.FileStream = File.Create(destFile)
                         ' The decompression stream is disposed before DFileStream, so all
@@ -324,11 +311,8 @@ Module Mdl_Files
                                    Optional ByVal RichTextBox As RichTextBox = Nothing, _
                                    Optional ByVal RichTextBoxEx As RichTextBox = Nothing) As Boolean
 
-        Dim Cadena As String 'General
-        Dim CadenaEx As String 'Decripcion Extendida
         Dim Mensaje As String
         Dim Mensaje2 As String = ""
-        Dim MensajeExt As String = ""
 
         ' Crear los stream de origen y destino y GZipStream, tomando los bytes de origen (FileStream) en el
         ' decorator (Compressionstream)
@@ -432,11 +416,8 @@ Module Mdl_Files
                                    Optional ByVal RichTextBox As RichTextBox = Nothing, _
                                    Optional ByVal RichTextBoxEx As RichTextBox = Nothing) As Boolean
 
-        Dim Cadena As String 'General
-        Dim CadenaEx As String 'Decripcion Extendida
         Dim Mensaje As String
         Dim Mensaje2 As String = ""
-        Dim MensajeExt As String = ""
 
         Form1.Cursor = Cursors.AppStarting
 
