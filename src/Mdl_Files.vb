@@ -221,10 +221,10 @@ Module Mdl_Files
                             ' The entry's folder (a folder entry ends in "\" after the replacement
                             ' above) is created when missing, since ExtractToFile makes none.
                             Dim CarpetaZipEx As String = DestinoZipEx.Substring(0, DestinoZipEx.LastIndexOf("\") + 1)
-                            If Not Directory.Exists(CarpetaZipEx) Then Dim Folder As DirectoryInfo = Directory.CreateDirectory(CarpetaZipEx)
+                            If Not Directory.Exists(CarpetaZipEx) Then Directory.CreateDirectory(CarpetaZipEx)
                             ' Overwrite is True, so files already in the target folder are
                             ' replaced by the packaged ones. A folder entry has nothing more to extract.
-                            If Not DestinoZipEx.EndsWith("\") Then Call System.IO.Compression.ZipFileExtensions.ExtractToFile(entry, DestinoZipEx, True)
+                            If Not DestinoZipEx.EndsWith("\") Then entry.ExtractToFile(DestinoZipEx, True)
                         Catch ex As Exception
                             ' A failing entry does not stop the loop. The remaining entries
                             ' are still extracted, and the function returns False at the end.
