@@ -96,7 +96,7 @@ Module Mdl_Files
                 ' Hidden files and names ending in ".gz" (case-sensitive, so ".GZ" still
                 ' passes) are not compressed. The function still reports success and returns
                 ' True for them.
-                If Not (File.GetAttributes(cfi.FullName) And FileAttributes.Hidden) = FileAttributes.Hidden And cfi.Extension <> ".gz" Then
+                If Not (File.GetAttributes(cfi.FullName) And FileAttributes.Hidden) = FileAttributes.Hidden And cfi.Extension <> PRG_COMPRESSFILESTREAM_EXT Then
                     Using dFileStream = File.Create(destFile)
                         ' The nested Using blocks dispose the GZipStream before the
                         ' FileStream. That writes the gzip trailer to the file before the file
@@ -500,7 +500,7 @@ Module Mdl_Files
         ' appended, for example "upd.gz" becomes "upd.gz.seg". Any earlier backup is
         ' overwritten, then the source is removed. On failure the source is kept and no backup
         ' is made.
-        System.IO.File.Copy(sourceFile, sourceFile + ".seg", True)
+        System.IO.File.Copy(sourceFile, sourceFile + PRG_SEGURIDAD_EXT, True)
 
         If My.Computer.FileSystem.FileExists(sourceFile) Then
             My.Computer.FileSystem.DeleteFile(sourceFile)

@@ -38,12 +38,8 @@ Module Module1
     ''' Nothing and yields just ".cln".
     ''' </summary>
     Public PRG_CLONE_FILE As String = PRG_NOMBRE & ".cln"
-    ''' <summary>
-    ''' The ".zip" suffix is a literal here, so it matches PRG_COMPRESS_EXT only while both read
-    ''' ".zip"; the same holds for ".gz" and PRG_COMPRESSFILESTREAM_EXT.
-    ''' </summary>
-    Public PRG_COMPRESS_FILE As String = PRG_CLONE_FILE & ".zip"
-    Public PRG_COMPRESS_FILESTREAM As String = PRG_CLONE_FILE & ".gz"
+    Public PRG_COMPRESS_FILE As String = PRG_CLONE_FILE & PRG_COMPRESS_EXT
+    Public PRG_COMPRESS_FILESTREAM As String = PRG_CLONE_FILE & PRG_COMPRESSFILESTREAM_EXT
     Public Const PRG_COMPRESS_EXT As String = ".zip"
     Public Const PRG_COMPRESSFILESTREAM_EXT As String = ".gz"
     Public Const PRG_FILE_COM As Boolean = False
