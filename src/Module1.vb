@@ -2,7 +2,6 @@ Imports System.IO
 
 Module Module1
 #Disable Warning BC42304 ' XML comment tag 'param' does not have a corresponding parameter on the method.
-#Disable Warning BC42304 ' XML comment tag 'param name' does not have a corresponding parameter on the method.
 
 #Region "Constantes"
     ''' <summary>
@@ -52,8 +51,8 @@ Module Module1
     ''' The port is kept as text, so callers must parse it before any numeric use.
     ''' </summary>
     Public Const PRG_NET_PUERTO As String = "4820"
-    Public PRG_NET_AUTOUPDATES As Char = "S"
-    Public PRG_NET_MENSAJES As Char = "S"
+    Public PRG_NET_AUTOUPDATES As Char = "S"c
+    Public PRG_NET_MENSAJES As Char = "S"c
     Public PRG_NET_IP As String = "192.168.1.1"
     Public PRG_NET_IPEX As String = "   .   .   .   "
     ''' <summary>
@@ -438,6 +437,5 @@ Module Module1
     Public listViewTemp As ListView
     Public listViewTemp1 As ListView
 
-#Enable Warning BC42304 ' XML comment tag 'param name' does not have a corresponding parameter on the method.
 #Enable Warning BC42304 ' XML comment tag 'param' does not have a corresponding parameter on the method.
 End Module
