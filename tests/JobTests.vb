@@ -59,7 +59,7 @@ Public Class JobTests
     Inherits TempFolderTest
 
     <Fact>
-    Public Sub Job1_NoArgumentsOpensWindowOnly()
+    Public Sub NoArgumentsOpensWindowOnly()
         Dim Frm As Form1 = ShowForm1(Nothing, Nothing)
         Assert.True(Frm.Visible)
         Assert.Equal("", Frm.Rtb_Log.Text)
@@ -67,7 +67,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Start_CommandLineReachesTheJob()
+    Public Sub CommandLineReachesTheJob()
         File.WriteAllText("datos.txt", "hola mundo")
         Dim Exe As String = GetType(Form1).Assembly.Location
         Using Programa As Process = Process.Start("mono", """" & Exe & """ datos.txt datos.txt.gz")
@@ -86,7 +86,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_ZipPackageLandsInRelativeFolder()
+    Public Sub ZipPackageLandsInRelativeFolder()
         WriteZip("paquete.zip", "a.txt", "vacia/", "sub/b.txt")
         Directory.CreateDirectory("carpeta")
         File.WriteAllText(Path.Combine("carpeta", "a.txt"), "viejo")
@@ -106,14 +106,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_GZipIsInflated()
+    Public Sub GZipIsInflated()
         WriteGZip("datos.gz", Text.Encoding.UTF8.GetBytes("hola mundo"))
         ShowForm1("datos.gz", "datos.txt")
         Assert.Equal("hola mundo", File.ReadAllText("datos.txt"))
     End Sub
 
     <Fact>
-    Public Sub Job4_FileIsCompressed()
+    Public Sub FileIsCompressed()
         File.WriteAllText("datos.txt", "hola mundo")
         Dim Frm As Form1 = ShowForm1("datos.txt", "datos.txt.gz")
         Assert.Equal("hola mundo", ReadGZip("datos.txt.gz"))
@@ -121,7 +121,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_BufferedPairRoundTripsAndKeepsSegCopy()
+    Public Sub BufferedPairRoundTripsAndKeepsSegCopy()
         Dim Texto As String = New String("x"c, 25000) & "fin"
         File.WriteAllText("a.txt", Texto)
 
@@ -136,7 +136,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_MessageGoesToAllOutputsWithTimeStamp()
+    Public Sub MessageGoesToAllOutputsWithTimeStamp()
         Dim Lbl As New Label, Log As New RichTextBox, LogEx As New RichTextBox
         Dim Num As Integer = Fcn_MensajesNum, NumEx As Integer = Fcn_MensajesExNum
 
