@@ -24,20 +24,20 @@ Public MustInherit Class TempFolderTest
         Return Frm
     End Function
 
-    Protected Shared Sub WriteGZip(ByVal File1 As String, ByVal Bytes As Byte())
-        Using Gz As New GZipStream(File.Create(File1), CompressionMode.Compress)
+    Protected Shared Sub WriteGZip(ByVal FilePath As String, ByVal Bytes As Byte())
+        Using Gz As New GZipStream(File.Create(FilePath), CompressionMode.Compress)
             Gz.Write(Bytes, 0, Bytes.Length)
         End Using
     End Sub
 
-    Protected Shared Function ReadGZip(ByVal File1 As String) As String
-        Using Reader As New StreamReader(New GZipStream(File.OpenRead(File1), CompressionMode.Decompress))
+    Protected Shared Function ReadGZip(ByVal FilePath As String) As String
+        Using Reader As New StreamReader(New GZipStream(File.OpenRead(FilePath), CompressionMode.Decompress))
             Return Reader.ReadToEnd()
         End Using
     End Function
 
-    Protected Shared Sub WriteZip(ByVal File1 As String, ParamArray Entries As String())
-        Using Zip As ZipArchive = ZipFile.Open(File1, ZipArchiveMode.Create)
+    Protected Shared Sub WriteZip(ByVal FilePath As String, ParamArray Entries As String())
+        Using Zip As ZipArchive = ZipFile.Open(FilePath, ZipArchiveMode.Create)
             For Each Entry As String In Entries
                 Using Writer As New StreamWriter(Zip.CreateEntry(Entry).Open())
                     Writer.Write("nuevo " & Entry)
